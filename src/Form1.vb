@@ -249,6 +249,7 @@ Public Class Form1
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         _SoStethLib.OpenSerialPort(_NetClient, SoSteth.SoSteth.BluetoothStethChannelInfo.CHANNEL_2)
+        UpdateButtons()
 
     End Sub
 
