@@ -70,10 +70,10 @@ Namespace NAudio.Wave
 
         Private Sub PlayLoop()
             Dim format As WaveFormat = _Provider.WaveFormat
-            Dim buffer(Math.Max(format.BlockAlign, format.AverageBytesPerSecond \ 10 \ format.BlockAlign * format.BlockAlign) - 1) As Byte
+            Dim buffer(format.ConvertLatencyToByteSize(100) - 1) As Byte
             Dim clock As Stopwatch = Stopwatch.StartNew()
             Dim ticks As Long = 0
-            Using writer As New WaveFileWriter(SPEAKER_FILE, format)
+            Using writer As New WaveFileWriter(New FileStream(SPEAKER_FILE, FileMode.Create, FileAccess.Write, FileShare.ReadWrite), format)
                 While _State <> PlaybackState.Stopped
                     If _State = PlaybackState.Playing Then
                         Dim count As Integer = _Provider.Read(buffer, 0, buffer.Length)
@@ -152,7 +152,7 @@ Namespace NAudio.Wave
         End Sub
 
         Private Sub RecordLoop()
-            Dim buffer(Math.Max(WaveFormat.BlockAlign, WaveFormat.AverageBytesPerSecond \ 10 \ WaveFormat.BlockAlign * WaveFormat.BlockAlign) - 1) As Byte
+            Dim buffer(WaveFormat.ConvertLatencyToByteSize(100) - 1) As Byte
             Dim clock As Stopwatch = Stopwatch.StartNew()
             Dim ticks As Long = 0
             While _Recording
