@@ -7,10 +7,10 @@ Public Class HighResTimer
     Public Declare Function QueryPerformanceFrequency Lib "Kernel32.dll" (ByRef timerFrequency As Long) As Boolean
 
     ' Imports the timeBeginPeriod() API function 
-    Public Declare Function timeBeginPeriod Lib "winmm.dll" (ByRef period As UInteger) As UInteger
+    Public Declare Function timeBeginPeriod Lib "winmm.dll" (ByVal period As UInteger) As UInteger
 
     ' Imports the timeEndPeriod() API function 
-    Public Declare Function timeEndPeriod Lib "winmm.dll" (ByRef period As UInteger) As UInteger
+    Public Declare Function timeEndPeriod Lib "winmm.dll" (ByVal period As UInteger) As UInteger
 
     Private isPerfCounterSupported As Boolean = False
     Private timerFrequency As Long = 0
