@@ -218,6 +218,7 @@ Public Class Form1
 
             End Try
         End While
+        t.Stop()
 
     End Sub
 
@@ -238,6 +239,7 @@ Public Class Form1
             Dim clientSocket As New TCPClientEX
             clientSocket.Client = t.EndAcceptSocket(result)
 
+            If _NetClient IsNot Nothing Then _NetClient.Dispose()
             _NetClient = New NetClient
             AddEventHandlers()
             _NetClient.AttachAndMonitor(clientSocket)
