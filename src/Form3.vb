@@ -11,6 +11,11 @@ Public Class Form3
     Private waveInDevice As WaveInEvent
     Private waveOutDevice As WaveOutEvent
     ''' <summary>
+    ''' Held while the capture callback uses waveOutDevice and while Stop clears it, since stopping
+    ''' the recording does not wait for a callback that is already running.
+    ''' </summary>
+    Private ReadOnly waveOutDeviceLock As New Object
+    ''' <summary>
     ''' This buffer feeds unfiltered playback. The second buffer feeds the filter, and the tweak
     ''' window is closed in Stopped.
     ''' </summary>
@@ -98,6 +103,7 @@ Public Class Form3
                 Started()
             End If
         Catch ex As Exception
+            btnStopRecording_Click(sender, e)
             MessageBox.Show("Error: " & ex.Message)
         End Try
     End Sub
@@ -134,19 +140,19 @@ Public Class Form3
 
 
     Private Sub btnStopRecording_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStopRecording.Click
-        ' Input is stopped before output so the filtered callback, which reads waveOutDevice, is
-        ' not left running against a cleared device.
         If waveInDevice IsNot Nothing Then
             waveInDevice.StopRecording()
             waveInDevice.Dispose()
             waveInDevice = Nothing
         End If
 
-        If waveOutDevice IsNot Nothing Then
-            waveOutDevice.Stop()
-            waveOutDevice.Dispose()
-            waveOutDevice = Nothing
-        End If
+        SyncLock waveOutDeviceLock
+            If waveOutDevice IsNot Nothing Then
+                waveOutDevice.Stop()
+                waveOutDevice.Dispose()
+                waveOutDevice = Nothing
+            End If
+        End SyncLock
 
         Stopped()
     End Sub
@@ -160,10 +166,13 @@ Public Class Form3
             ' Playback starts once half the sample rate, counted in bytes, is buffered. At 4000
             ' Hz, 16-bit mono that is 2000 bytes, 1000 samples or 0.25 s.
             If (bufferedWaveProvider2.BufferedBytes >= Integer.Parse(txtWFSampleRate.Text) / 2) Then
-                ' Later callbacks find it already playing and do not call Play again.
-                If waveOutDevice.PlaybackState <> PlaybackState.Playing Then
-                    waveOutDevice.Play()
-                End If
+                ' Later callbacks find it already playing and do not call Play again. A callback
+                ' still running after Stop finds the device cleared.
+                SyncLock waveOutDeviceLock
+                    If waveOutDevice IsNot Nothing AndAlso waveOutDevice.PlaybackState <> PlaybackState.Playing Then
+                        waveOutDevice.Play()
+                    End If
+                End SyncLock
             End If
         End If
 
@@ -208,6 +217,7 @@ Public Class Form3
                 Started()
             End If
         Catch ex As Exception
+            btnStopRecording_Click(sender, e)
             MessageBox.Show("Error: " & ex.Message)
         End Try
     End Sub
