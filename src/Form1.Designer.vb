@@ -31,7 +31,7 @@ Partial Class Form1
         Me.btnConnect = New System.Windows.Forms.Button
         Me.btnDisconnect = New System.Windows.Forms.Button
         Me.btnConnectAsServer = New System.Windows.Forms.Button
-        Me.Button1 = New System.Windows.Forms.Button
+        Me.btnOpenReceiver = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
         'btnOpenPort
@@ -112,21 +112,21 @@ Partial Class Form1
         Me.btnConnectAsServer.Text = "Wait for Connection"
         Me.btnConnectAsServer.UseVisualStyleBackColor = True
         '
-        'Button1
+        'btnOpenReceiver
         '
-        Me.Button1.Location = New System.Drawing.Point(17, 150)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(112, 23)
-        Me.Button1.TabIndex = 14
-        Me.Button1.Text = "Open Receiver"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnOpenReceiver.Location = New System.Drawing.Point(17, 150)
+        Me.btnOpenReceiver.Name = "btnOpenReceiver"
+        Me.btnOpenReceiver.Size = New System.Drawing.Size(112, 23)
+        Me.btnOpenReceiver.TabIndex = 14
+        Me.btnOpenReceiver.Text = "Open Receiver"
+        Me.btnOpenReceiver.UseVisualStyleBackColor = True
         '
         'Form1
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(760, 607)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.btnOpenReceiver)
         Me.Controls.Add(Me.btnConnectAsServer)
         Me.Controls.Add(Me.btnDisconnect)
         Me.Controls.Add(Me.btnConnect)
@@ -153,6 +153,6 @@ Partial Class Form1
     Friend WithEvents btnConnect As System.Windows.Forms.Button
     Friend WithEvents btnDisconnect As System.Windows.Forms.Button
     Friend WithEvents btnConnectAsServer As System.Windows.Forms.Button
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btnOpenReceiver As System.Windows.Forms.Button
 
 End Class

@@ -50,7 +50,7 @@ Public Class Form1
     End Sub
 
     Private Sub btnOpenPort_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenPort.Click
-        ' CHANNEL_1 opens the transmitter. Button1 opens the receiver on CHANNEL_2.
+        ' CHANNEL_1 opens the transmitter. btnOpenReceiver opens the receiver on CHANNEL_2.
         _SoStethLib.OpenSerialPort(_NetClient, SoSteth.SoSteth.BluetoothStethChannelInfo.CHANNEL_1)
         UpdateButtons()
     End Sub
@@ -185,7 +185,7 @@ Public Class Form1
     Private Sub btnConnectAsServer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConnectAsServer.Click
 
         If _ListenerThread Is Nothing Then
-            _ListenerThread = New Thread(AddressOf DoListen2)
+            _ListenerThread = New Thread(AddressOf DoListen)
             _ListenerThread.Name = "DoListen"
             _ListenerThread.Start()
         End If
@@ -198,7 +198,7 @@ Public Class Form1
     ''' Runs on its own thread. Each pass posts one asynchronous accept and blocks until that accept
     ''' completes or the form closes, so at most one accept is pending.
     ''' </summary>
-    Private Sub DoListen2()
+    Private Sub DoListen()
 
         ' Created on the listener thread, so until this runs, closing finds Nothing and skips the
         ' Set.
@@ -224,7 +224,7 @@ Public Class Form1
 
     Private Sub AcceptTcpClient(ByVal result As IAsyncResult)
 
-        ' Signal first so DoListen2 wakes and posts the next accept even if attaching this socket
+        ' Signal first so DoListen wakes and posts the next accept even if attaching this socket
         ' throws. The same handle is set on closing, so a callback can run after _Quitting is
         ' true.
         _TcpListenerWaitHandle.Set()
@@ -248,7 +248,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub btnOpenReceiver_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenReceiver.Click
 
         _SoStethLib.OpenSerialPort(_NetClient, SoSteth.SoSteth.BluetoothStethChannelInfo.CHANNEL_2)
         UpdateButtons()

@@ -71,7 +71,7 @@ Public Class Form1Tests
         Dim forms As Form1() = LinkedForms()
         Dim server As Form1 = forms(0), client As Form1 = forms(1)
 
-        client.Button1.PerformClick()
+        client.btnOpenReceiver.PerformClick()
         Assert.True(client.btnClosePort.Enabled)
         Assert.False(client.btnSetup.Enabled)
         server.btnOpenPort.PerformClick()
