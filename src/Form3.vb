@@ -78,10 +78,8 @@ Public Class Form3
             If cboMicrophones.SelectedIndex = -1 Then
                 MessageBox.Show("Please select a microphone.")
             Else
-                Dim idx As Integer = cboMicrophones.SelectedIndex
-
                 waveInDevice = New WaveInEvent()
-                waveInDevice.DeviceNumber = idx
+                waveInDevice.DeviceNumber = cboMicrophones.SelectedIndex
                 ' A non-numeric field makes Integer.Parse throw here, before any device is opened,
                 ' and the Catch below shows the message.
                 waveInDevice.WaveFormat = New WaveFormat(Integer.Parse(txtWFSampleRate.Text), Integer.Parse(txtWFBitDepth.Text), Integer.Parse(txtWFChannels.Text))
@@ -92,7 +90,7 @@ Public Class Form3
                 bufferedWaveProvider.DiscardOnBufferOverflow = True
 
                 waveOutDevice = New WaveOutEvent()
-                waveOutDevice.DeviceNumber = cboSpeakers.SelectedIndex()
+                waveOutDevice.DeviceNumber = cboSpeakers.SelectedIndex
                 waveOutDevice.Init(bufferedWaveProvider)
                 waveOutDevice.Play()
 
@@ -184,10 +182,8 @@ Public Class Form3
             If cboMicrophones.SelectedIndex = -1 Then
                 MessageBox.Show("Please select a microphone.")
             Else
-                Dim idx As Integer = cboMicrophones.SelectedIndex
-
                 waveInDevice = New WaveInEvent()
-                waveInDevice.DeviceNumber = idx
+                waveInDevice.DeviceNumber = cboMicrophones.SelectedIndex
                 waveInDevice.WaveFormat = New WaveFormat(Integer.Parse(txtWFSampleRate.Text), Integer.Parse(txtWFBitDepth.Text), Integer.Parse(txtWFChannels.Text))
 
                 bufferedWaveProvider = New BufferedWaveProvider(waveInDevice.WaveFormat)
@@ -198,7 +194,7 @@ Public Class Form3
                     bufferedWaveProvider2.DiscardOnBufferOverflow = True
 
                     waveOutDevice = New WaveOutEvent()
-                    waveOutDevice.DeviceNumber = cboSpeakers.SelectedIndex()
+                    waveOutDevice.DeviceNumber = cboSpeakers.SelectedIndex
 
                     ' The filter reads the second buffer as samples, and its output is what the
                     ' speaker plays.
